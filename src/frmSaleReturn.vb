@@ -1,0 +1,370 @@
+Imports EntityTier
+Imports BussinessTier
+Imports InitModule
+Partial Public Class frmSaleReturn
+    Inherits Form
+
+    ''' <summary>
+    ''' Handles an edit to one cell of the current grdDetail row. The column name is lower-cased
+    ''' before matching, so each gc.COL_ constant must be lower-case to match under binary string
+    ''' comparison. Any exception is shown to the user rather than rethrown. Cells already written
+    ''' before the failure keep their new values.
+    ''' </summary>
+    Private Sub grdChange(ByVal colName As String)
+        Try
+            Dim dBVAT As Double = 0
+            Dim dBSCTAX As Double = 0
+            Dim rowChange As DataGridViewRow = grdDetail.CurrentRow
+            Dim gzCurrency As String = gc.gCurrency_VND
+            Dim rowDetailChange As DataRow
+            Select Case colName.ToLower
+                Case gc.COL_ProductID
+                    ' Appending String.Empty turns an empty cell value into text, so Trim and
+                    ' ToUpper do not fail.
+                    Dim gs As String = rowChange.Cells(colName).Value & String.Empty
+                    If gs.Trim = String.Empty Then Exit Sub
+                    ' The code is looked up upper-cased. An unknown code opens the chooser instead
+                    ' of being rejected.
+                    If ProductBus.isExist(gs.ToUpper) = False Then
+                        Dim rpt As New frmProductChoice(gzCurrency)
+                        mInit.mShowFromDialog(rpt)
+                        gs = rpt.retProductID
+                        ' An empty result means the chooser was closed without a pick. Clearing
+                        ' the descriptive cells keeps the row from showing a previous product's
+                        ' details.
+                        If gs = String.Empty Then
+                            rowChange.Cells(colName).Value = gs
+                            rowChange.Cells(xCOL_ProductName).Value = String.Empty
+                            rowChange.Cells(xCOL_Unit).Value = String.Empty
+                            rowChange.Cells(xCOL_Spec).Value = String.Empty
+                            rowChange.Cells(xCOL_StoreID).Value = String.Empty
+                            Exit Sub
+                        End If
+                    End If
+                    ' The product must belong to the tax group selected in cboTAX. If it does not,
+                    ' the code is cleared and none of the later defaults are filled.
+                    If mIsExistProductTax(gs, cboTAX.SelectedValue & String.Empty) = False Then 'Kiem tra mat hang co thuoc nhom the nay ko?
+                        mInit.mShowMessage(mMsg.MSG_PRODUCTTAX_NO, mMsg.TITLE_ERROR, mMsg.TITLE_HELP_PRODUCTTAX_NO, mc.TYPEMSG_CRITICAL)
+                        rowChange.Cells(colName).Value = String.Empty
+                        Exit Sub
+                    End If
+                    Dim sngAvgPrice As Double = mGetAvgPrice(gs, cboTAX.SelectedValue & String.Empty)
+                    rowChange.Cells(xCOL_Price).Value = mInit.mFormatNumber(sngAvgPrice, mInit.mIntDigit_Price)
+                    Dim pro As ProductEntity = ProductBus.GetItemByKey(gs)
+                    ' The stored ID replaces whatever the user typed, so case and spelling match
+                    ' the product table.
+                    rowChange.Cells(colName).Value = pro.ID
+                    ' The spec is shown in parentheses only when present, e.g. "Bolt" with spec
+                    ' "M6" gives "Bolt (M6)".
+                    rowChange.Cells(xCOL_ProductName).Value = pro.Name & IIf(pro.Spec <> String.Empty, " (" & pro.Spec & ")", String.Empty)
+                    rowChange.Cells(xCOL_Unit).Value = pro.Unit
+                    rowChange.Cells(xCOL_Spec).Value = pro.Spec
+                    ' The store is filled automatically only when exactly one store exists. With
+                    ' several, the user must choose.
+                    If StoreBus.GetListArr.Count = 1 Then rowChange.Cells(xCOL_StoreID).Value = CType(StoreBus.GetListArr(0), StoreEntity).ID
+                    'VAT- accID
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdVAT.Name).Value) <> 0 Then
+                        ' The VAT account is defaulted only for rows with a nonzero VAT value and
+                        ' only when empty, so an account the user already chose is kept.
+                        rowChange.Cells(grdVATID.Name).Value = IIf((rowChange.Cells(grdVATID.Name).Value & String.Empty) = String.Empty, m_VATAccID, rowChange.Cells(grdVATID.Name).Value & String.Empty)
+                        rowChange.Cells(grdVATDt1ID.Name).Value = rowChange.Cells(grdVATDt1ID.Name).Value & String.Empty
+                        rowChange.Cells(grdVATDt2ID.Name).Value = rowChange.Cells(grdVATDt2ID.Name).Value & String.Empty
+                    End If
+
+                    ' The debit account and its two details default from the product's sale-return
+                    ' settings. Each is filled only if still empty.
+                    rowChange.Cells(grdDebitID.Name).Value = IIf((rowChange.Cells(grdDebitID.Name).Value & String.Empty) = String.Empty, pro.SaleReturnAccount & String.Empty, rowChange.Cells(grdDebitID.Name).Value & String.Empty)
+                    rowChange.Cells(grdDebitDt1ID.Name).Value = IIf((rowChange.Cells(grdDebitDt1ID.Name).Value & String.Empty) = String.Empty, pro.SaleReturnDetail1 & String.Empty, rowChange.Cells(grdDebitDt1ID.Name).Value & String.Empty)
+                    rowChange.Cells(grdDebitDt2ID.Name).Value = IIf((rowChange.Cells(grdDebitDt2ID.Name).Value & String.Empty) = String.Empty, pro.SaleReturnDetail2 & String.Empty, rowChange.Cells(grdDebitDt2ID.Name).Value & String.Empty)
+                    ' The credit side defaults from txtDeadLine. The account is taken from the
+                    ' first entry that lists that code as a detail. If none matches, the account
+                    ' stays empty while the detail is still set.
+                    If txtDeadLine.Text <> String.Empty Then
+                        Dim accID As String = String.Empty
+                        Dim listAcc As ArrayList = AccDt1Bus.ListDataByDetail1ID(txtDeadLine.Text)
+                        If listAcc.Count > 0 Then accID = CType(listAcc(0), AccDt1Entity).AccountID
+                        rowChange.Cells(grdCreditID.Name).Value = IIf((rowChange.Cells(grdCreditID.Name).Value & String.Empty) = String.Empty, accID, rowChange.Cells(grdCreditID.Name).Value & String.Empty)
+                        rowChange.Cells(grdCreditDt1ID.Name).Value = IIf((rowChange.Cells(grdCreditDt1ID.Name).Value & String.Empty) = String.Empty, txtDeadLine.Text, rowChange.Cells(grdCreditDt1ID.Name).Value & String.Empty)
+                        rowChange.Cells(grdCreditDt2ID.Name).Value = rowChange.Cells(grdCreditDt2ID.Name).Value & String.Empty
+                    End If
+
+                    'Tinh so tien=============================
+                    rowDetailChange = dtb.Rows(rowChange.Index)
+                    ' Recalculates only when FLD_FirsQuantity is zero; otherwise the stored
+                    ' figures are left alone. The amount is the average price for the row's store
+                    ' at txtInDate times FLD_TotalQuantity, e.g. 12,000 × 5 = 60,000.
+                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_FirsQuantity)) = 0 Then
+                        Dim dbTongTien As Double = 0 'tinh theo gia ban
+                        Dim dbTongTienNhap As Double = 0 'tinh theo gia nhap - tong tien cua totalquantity
+                        dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, gs, txtInDate.Text)
+                        dbTongTienNhap = dbTongTien * mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_TotalQuantity))
+                        rowDetailChange.Item(gc.FLD_Quantity) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
+                        rowDetailChange.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbTongTienNhap, mInit.mIntDigit_Amount)
+                    End If
+                    ' Runs last so it sees every cell set above.
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_StoreID
+                    Dim sg As String = rowChange.Cells(colName).Value & String.Empty
+                    If sg.Trim = String.Empty Then Exit Sub
+                    ' The chooser result is written back even when empty, so closing the chooser
+                    ' clears the store.
+                    If StoreBus.isExist(sg.ToUpper) = False Then
+                        Dim rpt As New frmStoreChoice(gzCurrency)
+                        mInit.mShowFromDialog(rpt)
+                        sg = rpt.retStoreID
+                        rowChange.Cells(colName).Value = sg
+                    Else
+                        rowChange.Cells(colName).Value = sg.ToUpper
+                    End If
+
+                    'Tinh so tien=============================
+                    rowDetailChange = dtb.Rows(rowChange.Index)
+                    ' Same recalculation as for a product change, because the average price
+                    ' depends on the store.
+                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_FirsQuantity)) = 0 Then
+                        Dim dbTongTien As Double = 0 'tinh theo gia ban
+                        Dim dbTongTienNhap As Double = 0 'tinh theo gia nhap - tong tien cua totalquantity
+                        Dim sgProductID As String = rowChange.Cells(xCOL_ProductID).Value & String.Empty
+                        dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, sgProductID, txtInDate.Text)
+                        dbTongTienNhap = dbTongTien * mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_TotalQuantity))
+                        rowDetailChange.Item(gc.FLD_Quantity) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
+                        rowDetailChange.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbTongTienNhap, mInit.mIntDigit_Amount)
+                    End If
+                ' The two detail columns must sit immediately right of the account column. They
+                ' are cleared first because details belong to the previous account.
+                Case gc.COL_CREDITID, gc.COL_DEBTID
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex + 1).Value = String.Empty
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex + 2).Value = String.Empty
+                    Dim sgAccID As String = grdDetail.CurrentCell.Value & String.Empty
+                    If sgAccID.Trim = String.Empty Then Exit Sub
+                    Dim acc As AccountEntity = AccountBus.GetItemByID(sgAccID)
+                    ' Only an existing account with no children is accepted as typed. A parent or
+                    ' unknown code opens the chooser.
+                    If AccountBus.isHasChild(sgAccID) Or acc Is Nothing Then
+                        Dim rpt As New frmAccountChoice(gzCurrency, sgAccID)
+                        mInit.mShowFromDialog(rpt)
+                        rowChange.Cells(colName).Value = rpt.retAccID
+                    End If
+                Case gc.COL_VATID
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex + 1).Value = String.Empty
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex + 2).Value = String.Empty
+                    Dim sgAccID As String = grdDetail.CurrentCell.Value & String.Empty
+                    If sgAccID.Trim = String.Empty Then Exit Sub
+                    Dim acc As AccountEntity = AccountBus.GetItemByID(sgAccID)
+                    If AccountBus.isHasChild(sgAccID) Or acc Is Nothing Then
+                        ' This chooser is limited to gc.ACC_VAT and opens on gc.ACC_VAT_DefaultID,
+                        ' not on the typed code.
+                        Dim rpt As New frmAccountChoice(gc.ACC_VAT, gc.ACC_VAT_DefaultID)
+                        mInit.mShowFromDialog(rpt)
+                        rowChange.Cells(colName).Value = rpt.retAccID
+                    End If
+                Case gc.COL_SCTAXID, gc.COL_DEPLID, gc.COL_DEADID
+                    ' The detail2 column to the right is cleared because it depends on this
+                    ' detail1.
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex + 1).Value = String.Empty
+                    Dim acctID As String = grdDetail.AccID
+                    Dim Detail1 As String = grdDetail.CurrentCell.Value & String.Empty
+                    ' A detail1 cannot exist without an account, so the cell is cleared.
+                    If acctID = String.Empty Then
+                        rowChange.Cells(colName).Value = String.Empty
+                        Exit Sub
+                    End If
+                    If Detail1.Trim = String.Empty Then Exit Sub
+                    Dim acc As AccDt1Entity = AccDt1Bus.GetItemByKey(acctID, Detail1)
+                    'Kiem tra tai khoan
+                    If acc IsNot Nothing Then
+                        rowChange.Cells(colName).Value = Detail1.ToUpper
+                    Else
+                        ' The chooser lists only the details of acctID.
+                        Dim rpt As New frmDetail1Choice(gzCurrency, acctID)
+                        mInit.mShowFromDialog(rpt)
+                        rowChange.Cells(colName).Value = rpt.retDt1ID
+                    End If
+                Case gc.COL_SCTAXDTID, gc.COL_DEPLDTID, gc.COL_DEADDTID
+                    Dim acctID As String = grdDetail.AccID
+                    Dim Detail1 As String = grdDetail.Detail1
+                    Dim Detail2 As String = grdDetail.CurrentCell.Value & String.Empty
+                    ' A detail2 needs both the account and detail1. If either is missing, the cell
+                    ' is cleared.
+                    If acctID = String.Empty Or Detail1 = String.Empty Then
+                        rowChange.Cells(colName).Value = String.Empty
+                        Exit Sub
+                    End If
+                    If Detail2.Trim = String.Empty Then Exit Sub
+                    Dim acc As AccDt1Dt2Entity = AccDt1Dt2Bus.GetItemByKey(acctID, Detail1, Detail2)
+                    'Kiem tra tai khoan
+                    If acc IsNot Nothing Then
+                        rowChange.Cells(colName).Value = Detail2.ToUpper
+                    Else
+                        Dim rpt As New frmDetail2Choice(gzCurrency, acctID, Detail1)
+                        mInit.mShowFromDialog(rpt)
+                        rowChange.Cells(colName).Value = rpt.retDt2ID
+                    End If
+                Case gc.COL_PriceNoTax
+                    ' When m_VAT is 1 the entry is reset to 0 and nothing downstream is
+                    ' recalculated.
+                    If m_VAT = 1 Then
+                        rowChange.Cells(colName).Value = 0
+                        Exit Sub
+                    End If
+                    Dim dbQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    ' The column to the left receives the entry times m_VAT, e.g. 10 × 2 = 20.
+                    Dim dbAmount As Double = dbQuantity * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmount, mInit.mIntDigit_Amount)
+
+                    Dim dbPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
+                    rowChange.Cells(xCOL_AmountForeign).Value = mInit.mFormatNumber(dbPrice * dbQuantity, mInit.mIntDigitDecimal)
+                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbPrice * dbQuantity * m_VAT, mInit.mIntDigit_Amount)
+
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    ' Tax is rate × amount / 100, e.g. 10 on 50,000 gives 5,000.
+                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
+                    ' Totals are refreshed before the per-row pricing call.
+                    sumTotal()
+
+                    'Tinh gia VND cho tung mua
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_TotalQuantity
+                    If m_VAT = 1 Then
+                        rowChange.Cells(colName).Value = 0
+                        Exit Sub
+                    End If
+                    Dim dbTotalQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbTotalAmount As Double = dbTotalQuantity * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbTotalAmount, mInit.mIntDigit_Amount)
+
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
+                    ' Derived only when the unit cost is empty and the amount is nonzero. The
+                    ' nonzero check also keeps the divisor below from being zero.
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdUnitCost.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value) <> 0 Then
+                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value)
+                        Dim dbPriceNoTaxIncludeAccume As Double = dbTotalQuantity / dbAmountForeign
+                        Dim dbDongia As Double = dbPriceNoTaxIncludeAccume * m_VAT
+                        rowChange.Cells(grdUnitCost.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigitDecimal)
+                        rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbDongia, mInit.mIntDigit_Price)
+                    End If
+
+                    sumTotal()
+                    'Tinh gia VND cho tung mua
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_Amount
+                    If m_VAT = 1 Then
+                        rowChange.Cells(colName).Value = 0
+                        Exit Sub
+                    End If
+                    Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbAmountHome As Double = dbAmountForeign * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
+                    sumTotal()
+                Case gc.COL_ConvertFrate
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdVAT.Name).Value) <> 0 Then
+                        rowChange.Cells(xCOL_VATID).Value = m_VATAccID
+                        rowChange.Cells(xCOL_VATDT1ID).Value = String.Empty
+                        rowChange.Cells(xCOL_VATDT2ID).Value = String.Empty
+                    End If
+                    sumTotal()
+                    'Tinh gia VND cho tung mua
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_Price
+                    Dim dbUnitPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
+                    Dim dbTotalVat As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    ' Both the line amount and the tax are rounded to whole units. Math.Round
+                    ' rounds halves to even. Example: 12,345.6 × 2 = 24,691.2 becomes 24,691, and
+                    ' 10% of it, 2,469.1, becomes 2,469.
+                    Dim dbNodeVat As Double = Math.Round(dbUnitPrice * dbTotalQtt)
+                    Dim dbSCVat As Double = Math.Round(dbTotalVat * (dbNodeVat / 100))
+                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbNodeVat, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigit_Amount)
+                    sumTotal()
+                    mChangeProductFromProduct(rowChange)
+
+                Case gc.COL_VATAmount
+                    Dim amountAcum As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVATAmount As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbTaxAmount As Double = amountAcum * (dbVATAmount / 100)
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbTaxAmount, mInit.mIntDigit_Amount)
+                    ' As above, the price is derived only when it is zero and the divisor is
+                    ' nonzero.
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdPrice.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value) <> 0 Then
+                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value)
+                        Dim dbPriceNoTaxIncludeAccume As Double = dbVATAmount / dbAmountForeign
+                        rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigit_Price)
+                    End If
+
+                    sumTotal()
+                    'Tinh gia VND cho tung mua
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_Quantity
+                    Dim PriceNoTax As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim amountNoTax As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Price).Value)
+
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+
+                    Dim rowDtAll As DataRow = dtb.Rows(rowChange.Index)
+                    ' With no product there is nothing to check or price.
+                    If (rowChange.Cells(xCOL_ProductID).Value & String.Empty) = String.Empty Then Exit Sub
+                    ' On failure the cell is cleared and gc.msgInvalid is written into the data
+                    ' row's total amount in place of a figure.
+                    If mIsExistProductTax(rowChange.Cells(xCOL_ProductID).Value.ToString, cboTAX.SelectedValue.ToString, PriceNoTax) = False Then     'Kiem tra mat hang co thuoc nhom the nay ko?
+                        rowChange.Cells(colName).Value = String.Empty
+                        rowDtAll.Item(gc.FLD_TotalAmount) = gc.msgInvalid
+                        Exit Sub
+                    End If
+
+                    Dim dbAmountHome As Double = Math.Round(amountNoTax * PriceNoTax)
+                    Dim dbSCVat As Double = Math.Round(dbConvertFrate * (dbAmountHome / 100))
+
+                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigit_Amount)
+
+                    'condition to sum total V------------------
+                    If mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_FirsQuantity)) <> 0 Then
+                        ' When FLD_FirsQuantity is set, the total amount is FLD_FirsQuantity ×
+                        ' FLD_TotalQuantity, e.g. 3 × 4,000 = 12,000.
+                        Dim dbQuantity As Double = 0
+                        Dim dbAmountForeign As Double = 0
+
+                        dbQuantity = mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_FirsQuantity))
+                        dbAmountForeign = dbQuantity * mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_TotalQuantity))
+
+                        rowDtAll.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbAmountForeign, mInit.mIntDigit_Amount)
+
+                    End If
+
+                    sumTotal()
+                    'Tinh gia VND cho tung mua
+                    mChangeProductFromProduct(rowChange)
+                Case gc.COL_Unit
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim sgUnit As String = rowChange.Cells(colName).Value & String.Empty
+                    ' Copies the unit to every row, including this one, that has the same positive
+                    ' conversion rate. Rows with a zero rate are never touched.
+                    For Each iRow As DataGridViewRow In grdDetail.Rows
+                        If mInit.mGetNumberDouble(iRow.Cells(xCOL_ConvertFrate).Value) = dbConvertFrate And dbConvertFrate > 0 Then
+                            iRow.Cells(colName).Value = sgUnit
+                        End If
+                    Next
+                Case gc.COL_Spec
+                    sumTotal()
+                Case gc.COL_TotalAmount
+                    mChangeProductFromProduct(rowChange)
+            End Select
+        Catch ex As Exception
+            mInit.mShowException(ex)
+        End Try
+    End Sub
+End Class
