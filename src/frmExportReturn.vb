@@ -5,6 +5,95 @@ Imports EntityTier
 Partial Public Class frmExportReturn
     Inherits System.Windows.Forms.Form
 
+#Region " Members "
+
+    ' dgList column names, lower-case; colCostRate and colTaxPercent both name the tax rate column.
+    Private Const colProductID As String = "productid"
+    Private Const colProductName As String = "productname"
+    Private Const colUnitName As String = "unitname"
+    Private Const colProductSpec As String = "productspec"
+    Private Const colStoreID As String = "storeid"
+    Private Const colSoluong As String = "soluong"
+    Private Const colDonGia As String = "dongia"
+    Private Const colTyGia As String = "tygia"
+    Private Const colTotal As String = "total"
+    Private Const colDonGiaCur As String = "dongiacur"
+    Private Const colTaxPercent As String = "taxpercent"
+    Private Const colCostRate As String = colTaxPercent
+    Private Const colCreditProductValue As String = "creditproductvalue"
+    Private Const colCreditProductValueCur As String = "creditproductvaluecur"
+    Private Const colGroupRowNum As String = "grouprownum"
+    Private Const colCreditProductValuePercent As String = "creditproductvaluepercent"
+    Private Const colTaxType As String = "taxtype"
+    Private Const colTaxAccID As String = "taxaccid"
+    Private Const colTaxDetail1 As String = "taxdetail1"
+    Private Const colTaxDetail2 As String = "taxdetail2"
+    Private Const colDebitAccID As String = "debitaccid"
+    Private Const colDebitDetail1 As String = "debitdetail1"
+    Private Const colDebitDetail2 As String = "debitdetail2"
+    Private Const colCreditAccID As String = "creditaccid"
+    Private Const colCreditDetail1 As String = "creditdetail1"
+    Private Const colCreditDetail2 As String = "creditdetail2"
+    Private Const colExpenseTKN As String = "expensetkn"
+    Private Const colStockDetail1 As String = "stockdetail1"
+    Private Const colStockDetail2 As String = "stockdetail2"
+    Private Const colCostID As String = "costid"
+    Private Const colNote As String = "note"
+
+    ' Settings of PresentationTier.exe.config.
+    Private intGroupID As Integer = CInt(Val(System.Configuration.ConfigurationManager.AppSettings("GroupID")))
+    Private strTaxAccID As String = System.Configuration.ConfigurationManager.AppSettings("TaxAccID") & String.Empty
+
+    ''' <summary>The rate of the foreign entries; 1 means there are none.</summary>
+    Private ReadOnly Property dblExRateItem As Double
+        Get
+            Return mGetNumberDouble(txtExRate.Text)
+        End Get
+    End Property
+
+    Private Sub frmExportReturn_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Try
+            cboPriceCur.DisplayMember = "ListID"
+            cboPriceCur.ValueMember = "ListID"
+            cboPriceCur.DataSource = PriceListBus.GetListID
+        Catch ex As Exception
+            mShowException(ex)
+        End Try
+    End Sub
+
+    Private Sub dgList_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgList.CellEndEdit
+        mSetNewCell(dgList.Columns(e.ColumnIndex).Name)
+    End Sub
+
+    ''' <summary>True when the product has a price in the list chosen in cboPriceCur.</summary>
+    Private Function isExist(ByVal strProductID As String, ByVal strPriceCur As String) As Boolean
+        Return PriceListBus.isExist(strPriceCur, strProductID)
+    End Function
+
+    Private Function mGetPriceProduct(ByVal strProductID As String, ByVal strPriceCur As String) As Double
+        Return PriceListBus.GetPrice(strPriceCur, strProductID)
+    End Function
+
+    ''' <summary>True when the list chosen in cboPriceCur holds at least dblQuantity of the product.</summary>
+    Private Function mCheckQuantity(ByVal strProductID As String, ByVal strPriceCur As String, ByVal dblQuantity As Double) As Boolean
+        Return PriceListBus.isExist(strPriceCur, strProductID, dblQuantity)
+    End Function
+
+    ''' <summary>Fills the line's stock account and its details from its product, when the account is empty.</summary>
+    Private Sub mSetStockAccount(ByVal vdRow As DataGridViewRow)
+        Dim objItem As ProductEntity = ProductBus.GetItemByKey(vdRow.Cells(colProductID).Value & String.Empty)
+        If objItem Is Nothing OrElse vdRow.Cells(colTKN.Name).Value & String.Empty <> String.Empty Then Exit Sub
+        vdRow.Cells(colTKN.Name).Value = objItem.StockAccount
+        vdRow.Cells(colDt1.Name).Value = objItem.StockDetail1
+        vdRow.Cells(colDt2.Name).Value = objItem.StockDetail2
+    End Sub
+
+    Private Sub mSumTotalAll()
+        lblTotal.Text = "Amount: " & mFormatNumber(dgList.mSum(colTotal), mIntDigit_Amount) & "    Tax: " & mFormatNumber(dgList.mSum(colCreditProductValue), mIntDigit_Amount)
+    End Sub
+
+#End Region
+
 #Region " Methods "
 
     ''' <summary>

@@ -4,6 +4,102 @@ Imports InitModule
 Partial Public Class frmSaleReturn
     Inherits Form
 
+#Region " Members "
+
+    ' grdDetail column names; xCOL_ConvertFrate and xCOL_VATRate both name the VAT rate column.
+    Private Const xCOL_ProductID As String = "ProductID"
+    Private Const xCOL_ProductName As String = "ProductName"
+    Private Const xCOL_Unit As String = "Unit"
+    Private Const xCOL_Spec As String = "Spec"
+    Private Const xCOL_StoreID As String = gc.FLD_StoreID
+    Private Const xCOL_Quantity As String = gc.FLD_TotalQuantity
+    Private Const xCOL_Price As String = "Price"
+    Private Const xCOL_AmountHome As String = "AmountHome"
+    Private Const xCOL_AmountForeign As String = "AmountForeign"
+    Private Const xCOL_VATRate As String = "VATRate"
+    Private Const xCOL_ConvertFrate As String = xCOL_VATRate
+    Private Const xCOL_VATAmount As String = "VATAmount"
+    Private Const xCOL_SCVAT As String = "SCVAT"
+    Private Const xCOL_VATID As String = "VATID"
+    Private Const xCOL_VATDT1ID As String = "VATDT1ID"
+    Private Const xCOL_VATDT2ID As String = "VATDT2ID"
+
+    ''' <summary>The rows behind grdDetail, one field per column: row i is grid row i.</summary>
+    Friend WithEvents dtb As New DataTable
+    Private m_VATAccID As String = gc.ACC_VAT_DefaultID
+
+    ''' <summary>The rate of the foreign entries; 1 means there are none.</summary>
+    Private ReadOnly Property m_VAT As Double
+        Get
+            Return mInit.mGetNumberDouble(txtRate.Text)
+        End Get
+    End Property
+
+    Private Sub frmSaleReturn_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Try
+            For Each col As DataGridViewColumn In grdDetail.Columns
+                dtb.Columns.Add(col.Name)
+            Next
+            cboTAX.DisplayMember = "ListID"
+            cboTAX.ValueMember = "ListID"
+            cboTAX.DataSource = PriceListBus.GetListID
+            txtInDate.Text = Date.Today.ToString("yyyy-MM-dd")
+        Catch ex As Exception
+            mInit.mShowException(ex)
+        End Try
+    End Sub
+
+    ' dtb keeps a row for each grid row that has been written, the new row included, and each field holds what its cell holds,
+    ' whichever of the two is written.
+    Private Sub grdDetail_RowsRemoved(ByVal sender As Object, ByVal e As DataGridViewRowsRemovedEventArgs) Handles grdDetail.RowsRemoved
+        Do While dtb.Rows.Count > Math.Max(grdDetail.Rows.Count, e.RowIndex)
+            dtb.Rows.RemoveAt(e.RowIndex)
+        Loop
+    End Sub
+
+    Private Sub grdDetail_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdDetail.CellValueChanged
+        If e.RowIndex < 0 Then Exit Sub
+        Do While dtb.Rows.Count < grdDetail.Rows.Count
+            dtb.Rows.Add()
+        Loop
+        Dim strValue As String = grdDetail(e.ColumnIndex, e.RowIndex).Value & String.Empty
+        If dtb.Rows(e.RowIndex).Item(e.ColumnIndex) & String.Empty <> strValue Then dtb.Rows(e.RowIndex).Item(e.ColumnIndex) = strValue
+    End Sub
+
+    Private Sub dtb_ColumnChanged(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs) Handles dtb.ColumnChanged
+        Dim objCell As DataGridViewCell = grdDetail(e.Column.ColumnName, dtb.Rows.IndexOf(e.Row))
+        If objCell.Value & String.Empty <> e.ProposedValue & String.Empty Then objCell.Value = e.ProposedValue
+    End Sub
+
+    ''' <summary>An edit ends: grdChange recomputes the line.</summary>
+    Private Sub grdDetail_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdDetail.CellEndEdit
+        grdChange(grdDetail.Columns(e.ColumnIndex).Name)
+    End Sub
+
+    ''' <summary>True when the product is in the list chosen in cboTAX, with at least dblQuantity there.</summary>
+    Private Function mIsExistProductTax(ByVal strProductID As String, ByVal strListID As String, Optional ByVal dblQuantity As Double = 0) As Boolean
+        Return PriceListBus.isExist(strListID, strProductID, dblQuantity)
+    End Function
+
+    ''' <summary>The product's price in the list chosen in cboTAX.</summary>
+    Private Function mGetAvgPrice(ByVal strProductID As String, ByVal strListID As String) As Double
+        Return PriceListBus.GetPrice(strListID, strProductID)
+    End Function
+
+    Private Sub sumTotal()
+        lblTotal.Text = "Amount: " & mInit.mFormatNumber(grdDetail.mSum(xCOL_AmountHome), mInit.mIntDigit_Amount) & "    VAT: " & mInit.mFormatNumber(grdDetail.mSum(xCOL_VATAmount), mInit.mIntDigit_Amount)
+    End Sub
+
+    ''' <summary>Tinh gia VND cho tung mua: the line's cost amount, its fixed cost (or else its average cost) times its quantity.</summary>
+    Private Sub mChangeProductFromProduct(ByVal rowChange As DataGridViewRow)
+        Dim rowDetail As DataRow = dtb.Rows(rowChange.Index)
+        Dim dblCost As Double = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_FirsQuantity))
+        If dblCost = 0 Then dblCost = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_Quantity))
+        rowDetail.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dblCost * mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_TotalQuantity)), mInit.mIntDigit_Amount)
+    End Sub
+
+#End Region
+
     ''' <summary>
     ''' Handles an edit to one cell of the current grdDetail row. The column name is lower-cased
     ''' before matching, so each gc.COL_ constant must be lower-case to match under binary string
