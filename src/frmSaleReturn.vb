@@ -49,7 +49,7 @@ Partial Public Class frmSaleReturn
         End Try
     End Sub
 
-    ' dtb keeps a row for each grid row that has been written, the new row included, and each field holds what its cell holds,
+    ' dtb keeps a row for each grid row, added once the row is written or edited, and each field holds what its cell holds,
     ' whichever of the two is written.
     Private Sub grdDetail_RowsRemoved(ByVal sender As Object, ByVal e As DataGridViewRowsRemovedEventArgs) Handles grdDetail.RowsRemoved
         Do While dtb.Rows.Count > Math.Max(grdDetail.Rows.Count, e.RowIndex)
@@ -57,11 +57,15 @@ Partial Public Class frmSaleReturn
         Loop
     End Sub
 
-    Private Sub grdDetail_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdDetail.CellValueChanged
-        If e.RowIndex < 0 Then Exit Sub
+    Private Sub mAddRows()
         Do While dtb.Rows.Count < grdDetail.Rows.Count
             dtb.Rows.Add()
         Loop
+    End Sub
+
+    Private Sub grdDetail_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdDetail.CellValueChanged
+        If e.RowIndex < 0 Then Exit Sub
+        mAddRows()
         Dim strValue As String = grdDetail(e.ColumnIndex, e.RowIndex).Value & String.Empty
         If dtb.Rows(e.RowIndex).Item(e.ColumnIndex) & String.Empty <> strValue Then dtb.Rows(e.RowIndex).Item(e.ColumnIndex) = strValue
     End Sub
@@ -73,6 +77,7 @@ Partial Public Class frmSaleReturn
 
     ''' <summary>An edit ends: grdChange recomputes the line.</summary>
     Private Sub grdDetail_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdDetail.CellEndEdit
+        mAddRows()
         grdChange(grdDetail.Columns(e.ColumnIndex).Name)
     End Sub
 

@@ -11,6 +11,15 @@ Module UI
     ''' <summary>Opens a form as Sub Main does, on the shipped master data.</summary>
     Function mOpen(Of T As {Form, New})() As T
         mUseData()
+        ' A modal window that no test answers is closed on the guard's second look, so that a fault fails its test instead of hanging it.
+        Dim lstSeen As New List(Of Form)
+        Dim tmrGuard As New Timer With {.Interval = 2000}
+        AddHandler tmrGuard.Tick, Sub()
+                                      Dim lstModal As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(objForm) objForm.Modal).ToList
+                                      lstModal.Intersect(lstSeen).ToList.ForEach(Sub(objForm) objForm.Close())
+                                      lstSeen = lstModal
+                                  End Sub
+        tmrGuard.Start()
         Dim frm As New T
         frm.Show()
         Application.DoEvents()
