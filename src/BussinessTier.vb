@@ -1,6 +1,3 @@
-Imports System.Configuration
-Imports System.IO
-Imports System.Reflection
 Imports EntityTier
 
 Namespace Global.BussinessTier

@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Namespace Global.InitModule
 
     ''' <summary>Shared helpers of the presentation tier: numbers as the grids show them, messages and dialogs.</summary>

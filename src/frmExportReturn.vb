@@ -41,8 +41,8 @@ Partial Public Class frmExportReturn
     Private Const colNote As String = "note"
 
     ' Settings of PresentationTier.exe.config.
-    Private intGroupID As Integer = CInt(Val(System.Configuration.ConfigurationManager.AppSettings("GroupID")))
-    Private strTaxAccID As String = System.Configuration.ConfigurationManager.AppSettings("TaxAccID") & String.Empty
+    Private intGroupID As Integer = CInt(Val(ConfigurationManager.AppSettings("GroupID")))
+    Private strTaxAccID As String = ConfigurationManager.AppSettings("TaxAccID") & String.Empty
 
     ''' <summary>The rate of the foreign entries; 1 means there are none.</summary>
     Private ReadOnly Property dblExRateItem As Double

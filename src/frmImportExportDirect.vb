@@ -20,7 +20,7 @@ Partial Public Class frmImportExportDirect
     Private Sub HandleCellClick(ByVal strColumnName As String)
         Dim rowTemplate As DataRowView = dgvListTemplate.CurrentRow.DataBoundItem
         Dim dtbData As DataTable = BussinessTier.MasterData.Data.Tables(rowTemplate("TableName"))
-        Dim strFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(BussinessTier.MasterData.FilePath), rowTemplate("FileName"))
+        Dim strFile As String = Path.Combine(Path.GetDirectoryName(BussinessTier.MasterData.FilePath), rowTemplate("FileName"))
         Select Case strColumnName
             Case colExport.Name
                 dtbData.WriteXml(strFile, XmlWriteMode.WriteSchema)
