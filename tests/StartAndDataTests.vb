@@ -23,7 +23,7 @@ Public Class MasterDataTests
     <Fact>
     Sub LookupsIgnoreCaseAndReturnTheStoredKey()
         mUseData()
-        Assert.True(ProductBus.isExist("SP01".ToLower.ToUpper) And ProductBus.isExist("sp01"))
+        Assert.True(ProductBus.isExist("SP01") And ProductBus.isExist("sp01"))
         Assert.Equal("SP01", ProductBus.GetItemByKey("sp01").ID)
         Assert.Equal("131", AccDt1Bus.GetItemByKey("131", "kh01").AccountID)
         Assert.NotNull(AccDt1Dt2Bus.GetItemByKey("131", "KH01", "hd02"))
