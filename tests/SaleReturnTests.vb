@@ -20,7 +20,7 @@ Public Class SaleReturnTests
         Assert.Equal("Nut", mCell(frm.grdDetail, "ProductName"))
         mChoose(Nothing)
         mType(frm.grdDetail, "ProductID", "y")
-        Assert.Equal("||||", String.Join("|", {"ProductID", "ProductName", "Unit", "Spec", "StoreID"}.Select(Function(c) mCell(frm.grdDetail, c))))
+        Assert.Equal("||||", mCells(frm.grdDetail, 0, "ProductID", "ProductName", "Unit", "Spec", "StoreID"))
     End Sub
 
     <Fact>
@@ -53,7 +53,7 @@ Public Class SaleReturnTests
         mType(grd, "CreditID", "131")
         mType(grd, "CreditDt1ID", "kh01")
         mType(grd, "CreditDt2ID", "hd02")
-        Assert.Equal("131|KH01|HD02", String.Join("|", {"CreditID", "CreditDt1ID", "CreditDt2ID"}.Select(Function(c) mCell(grd, c))))
+        Assert.Equal("131|KH01|HD02", mCells(grd, 0, "CreditID", "CreditDt1ID", "CreditDt2ID"))
         Dim lstListed = mChoose("HD01")
         mType(grd, "CreditDt2ID", "zz")
         Assert.Equal({"frmDetail2Choice: HD01", "HD01", "HD02"}, lstListed)
@@ -63,7 +63,7 @@ Public Class SaleReturnTests
         Assert.Equal("KH02", mCell(grd, "CreditDt1ID"))
         lstListed = mChoose("1561")
         mType(grd, "CreditID", "156")
-        Assert.Equal("1561|||", String.Join("|", {"CreditID", "CreditDt1ID", "CreditDt2ID", "DebitID"}.Select(Function(c) mCell(grd, c))))
+        Assert.Equal("1561|||", mCells(grd, 0, "CreditID", "CreditDt1ID", "CreditDt2ID", "DebitID"))
         lstListed = mChoose(Nothing)
         mType(grd, "VATID", "3331")
         Assert.Equal({"frmAccountChoice: 33311  Output VAT, home", "33311  Output VAT, home", "33312  Output VAT, import"}, lstListed)
@@ -81,16 +81,16 @@ Public Class SaleReturnFigureTests
         Assert.Equal("0", mCell(grd, "PriceNoTax"))
         frm.txtRate.Text = "2"
         mType(grd, "PriceNoTax", "5000")
-        Assert.Equal("10,000.00|25,000.00|50,000.00|5,000.00|2,500.00", String.Join("|", {"Price", "AmountForeign", "AmountHome", "VATAmount", "SCVAT"}.Select(Function(c) mCell(grd, c))))
+        Assert.Equal("10,000.00|25,000.00|50,000.00|5,000.00|2,500.00", mCells(grd, 0, "Price", "AmountForeign", "AmountHome", "VATAmount", "SCVAT"))
         mType(grd, "SCVAT", "100")
         Assert.Equal("200.00", mCell(grd, "VATAmount"))
         mType(grd, "AmountForeign", "30000")
-        Assert.Equal("60,000.00|6,000.00|3,000.00|5000", String.Join("|", {"AmountHome", "VATAmount", "SCVAT", "PriceNoTax"}.Select(Function(c) mCell(grd, c))))
+        Assert.Equal("60,000.00|6,000.00|3,000.00|5000", mCells(grd, 0, "AmountHome", "VATAmount", "SCVAT", "PriceNoTax"))
         mType(grd, "VATRate", "5")
-        Assert.Equal("3,000.00|33311", mCell(grd, "VATAmount") & "|" & mCell(grd, "VATID"))
+        Assert.Equal("3,000.00|33311", mCells(grd, 0, "VATAmount", "VATID"))
         mType(grd, "Quantity", "4", 1)
         mType(grd, "AmountForeign", "100", 1)
-        Assert.Equal("25.00|50.00|200.00", mCell(grd, "PriceNoTax", 1) & "|" & mCell(grd, "Price", 1) & "|" & mCell(grd, "AmountHome", 1))
+        Assert.Equal("25.00|50.00|200.00", mCells(grd, 1, "PriceNoTax", "Price", "AmountHome"))
         Assert.Equal("Amount: 60,200.00    VAT: 3,000.00", frm.lblTotal.Text)
     End Sub
 
@@ -102,7 +102,7 @@ Public Class SaleReturnFigureTests
         mType(grd, "VATRate", "10")
         mType(grd, "Quantity", "2")
         mType(grd, "Price", "12345.6")
-        Assert.Equal("24,691.00|2,469.00", mCell(grd, "AmountHome") & "|" & mCell(grd, "VATAmount"))
+        Assert.Equal("24,691.00|2,469.00", mCells(grd, 0, "AmountHome", "VATAmount"))
         mType(grd, "Quantity", "6000")
         Assert.Equal("|Invalid", mCell(grd, "Quantity") & "|" & frm.dtb.Rows(0)("CostAmount"))
         mType(grd, "CostPrice", "3")
@@ -111,7 +111,7 @@ Public Class SaleReturnFigureTests
         mType(grd, "VATRate", "10", 1)
         mType(grd, "Quantity", "4", 1)
         mType(grd, "AmountHome", "50000", 1)
-        Assert.Equal("5,000.00|12,500.00", mCell(grd, "VATAmount", 1) & "|" & mCell(grd, "Price", 1))
+        Assert.Equal("5,000.00|12,500.00", mCells(grd, 1, "VATAmount", "Price"))
         Assert.Equal("Amount: 49,432,400.00    VAT: 4,943,240.00", frm.lblTotal.Text)
     End Sub
 

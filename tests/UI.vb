@@ -39,6 +39,11 @@ Module UI
         Return grd.Rows(intRow).Cells(strCol).Value & String.Empty
     End Function
 
+    ''' <summary>The cells of one row, joined by "|".</summary>
+    Function mCells(ByVal grd As DataGridView, ByVal intRow As Integer, ByVal ParamArray arrCol() As String) As String
+        Return String.Join("|", arrCol.Select(Function(strCol) mCell(grd, strCol, intRow)))
+    End Function
+
     ''' <summary>Answers the next modal window (a choice dialog or a message box) once it shows.</summary>
     Sub mAnswer(ByVal actAnswer As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 50}
