@@ -7,7 +7,7 @@ Partial Public Class frmExportReturn
 
 #Region " Members "
 
-    ' dgList column names, lower-case; colCostRate and colTaxPercent both name the tax rate column.
+    ' dgList column names, lower-case.
     Private Const colProductID As String = "productid"
     Private Const colProductName As String = "productname"
     Private Const colUnitName As String = "unitname"
@@ -19,7 +19,6 @@ Partial Public Class frmExportReturn
     Private Const colTotal As String = "total"
     Private Const colDonGiaCur As String = "dongiacur"
     Private Const colTaxPercent As String = "taxpercent"
-    Private Const colCostRate As String = colTaxPercent
     Private Const colCreditProductValue As String = "creditproductvalue"
     Private Const colCreditProductValueCur As String = "creditproductvaluecur"
     Private Const colGroupRowNum As String = "grouprownum"
@@ -377,10 +376,10 @@ Partial Public Class frmExportReturn
                 Case colGroupRowNum
                     Dim dblDonGia As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
                     Dim dblSoluong As Double = mGetNumberDouble(vdRow.Cells(colSoluong).Value)
-                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colCostRate).Value)
+                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     ' Math.Round rounds halves to even, so 37.5 becomes 38 but 36.5 becomes 36.
                     ' Tax is taken from the rounded amount and is not itself rounded: 38 at
-                    ' colCostRate 10 gives 3.8.
+                    ' colTaxPercent 10 gives 3.8.
                     Dim dblThanhTien As Double = Math.Round(dblDonGia * dblSoluong)
                     Dim dblThue As Double = dblCostRate * (dblThanhTien / 100)
 
@@ -390,10 +389,10 @@ Partial Public Class frmExportReturn
                     mSetStockAccount(vdRow)
                 Case colCreditProductValuePercent
                     Dim dblCostRate As Double, dblThanhTien As Double, dblThue As Double
-                    dblCostRate = mGetNumberDouble(vdRow.Cells(colCostRate).Value)
+                    dblCostRate = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     dblThanhTien = mGetNumberDouble(vdRow.Cells(strColName).Value)
 
-                    ' The edited cell is treated as the amount. 500 at colCostRate 8 gives 40.
+                    ' The edited cell is treated as the amount. 500 at colTaxPercent 8 gives 40.
                     dblThue = dblCostRate * (dblThanhTien / 100)
 
                     vdRow.Cells(colCreditProductValue).Value = mFormatNumber(dblThue, mIntDigit_Amount)
@@ -410,7 +409,7 @@ Partial Public Class frmExportReturn
                 Case colSoluong
                     Dim dblSoluong As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
                     Dim dblDonGia As Double = mGetNumberDouble(vdRow.Cells(colDonGia).Value)
-                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colCostRate).Value)
+                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     ' An empty product exits before the quantity check, leaving the totals
                     ' unchanged.
                     If vdRow.Cells(colProductID).Value & String.Empty = String.Empty Then Exit Sub

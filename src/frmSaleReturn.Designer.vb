@@ -7,7 +7,7 @@ Partial Public Class frmSaleReturn
     Friend WithEvents txtInDate As TextBox
     Friend WithEvents txtRate As TextBox
     Friend WithEvents lblTotal As Label
-    Friend grdAmount, grdPrice, grdUnitCost, grdVAT As DataGridViewTextBoxColumn
+    Friend grdQuantity, grdPrice, grdPriceNoTax, grdVAT As DataGridViewTextBoxColumn
     Friend grdVATID, grdVATDt1ID, grdVATDt2ID, grdDebitID, grdDebitDt1ID, grdDebitDt2ID, grdCreditID, grdCreditDt1ID, grdCreditDt2ID As DataGridViewTextBoxColumn
 
     <System.Diagnostics.DebuggerStepThrough()>
@@ -21,9 +21,9 @@ Partial Public Class frmSaleReturn
         Dim pnlTop As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
         pnlTop.Controls.AddRange({New Label With {.Text = "List", .AutoSize = True}, Me.cboTAX, New Label With {.Text = "Customer", .AutoSize = True}, Me.txtDeadLine,
                                   New Label With {.Text = "Date", .AutoSize = True}, Me.txtInDate, New Label With {.Text = "Rate", .AutoSize = True}, Me.txtRate})
-        Me.grdAmount = New DataGridViewTextBoxColumn With {.Name = xCOL_Quantity, .HeaderText = "Quantity"}
+        Me.grdQuantity = New DataGridViewTextBoxColumn With {.Name = xCOL_Quantity, .HeaderText = "Quantity"}
         Me.grdPrice = New DataGridViewTextBoxColumn With {.Name = xCOL_Price, .HeaderText = "Price"}
-        Me.grdUnitCost = New DataGridViewTextBoxColumn With {.Name = "PriceNoTax", .HeaderText = "Foreign price"}
+        Me.grdPriceNoTax = New DataGridViewTextBoxColumn With {.Name = "PriceNoTax", .HeaderText = "Foreign price"}
         Me.grdVAT = New DataGridViewTextBoxColumn With {.Name = xCOL_VATAmount, .HeaderText = "VAT"}
         Me.grdVATID = New DataGridViewTextBoxColumn With {.Name = xCOL_VATID, .HeaderText = "VAT account", .Tag = "Account"}
         Me.grdVATDt1ID = New DataGridViewTextBoxColumn With {.Name = xCOL_VATDT1ID, .HeaderText = "VAT detail 1"}
@@ -40,15 +40,15 @@ Partial Public Class frmSaleReturn
         Me.grdDetail.Columns.Add(xCOL_Unit, "Unit")
         Me.grdDetail.Columns.Add(xCOL_Spec, "Spec")
         Me.grdDetail.Columns.Add(xCOL_StoreID, "Store")
-        Me.grdDetail.Columns.AddRange({Me.grdAmount, Me.grdPrice, Me.grdUnitCost})
+        Me.grdDetail.Columns.AddRange({Me.grdQuantity, Me.grdPrice, Me.grdPriceNoTax})
         Me.grdDetail.Columns.Add(xCOL_AmountHome, "Amount")
         Me.grdDetail.Columns.Add(xCOL_AmountForeign, "Foreign amount")
         Me.grdDetail.Columns.Add(xCOL_VATRate, "VAT %")
         Me.grdDetail.Columns.Add(Me.grdVAT)
         Me.grdDetail.Columns.Add(xCOL_SCVAT, "Foreign VAT")
         Me.grdDetail.Columns.AddRange({Me.grdVATID, Me.grdVATDt1ID, Me.grdVATDt2ID, Me.grdDebitID, Me.grdDebitDt1ID, Me.grdDebitDt2ID, Me.grdCreditID, Me.grdCreditDt1ID, Me.grdCreditDt2ID})
-        Me.grdDetail.Columns.Add(gc.FLD_FirsQuantity, "Fixed cost")
-        Me.grdDetail.Columns.Add(gc.FLD_Quantity, "Average cost")
+        Me.grdDetail.Columns.Add(gc.FLD_CostPrice, "Fixed cost")
+        Me.grdDetail.Columns.Add(gc.FLD_AvgCost, "Average cost")
         Me.grdDetail.Columns.Add(gc.FLD_TotalAmount, "Cost amount")
         Me.Controls.AddRange({Me.grdDetail, pnlTop, Me.lblTotal})
         Me.Text = "Sale return"

@@ -6,7 +6,7 @@ Partial Public Class frmSaleReturn
 
 #Region " Members "
 
-    ' grdDetail column names; xCOL_ConvertFrate and xCOL_VATRate both name the VAT rate column.
+    ' grdDetail column names.
     Private Const xCOL_ProductID As String = "ProductID"
     Private Const xCOL_ProductName As String = "ProductName"
     Private Const xCOL_Unit As String = "Unit"
@@ -17,7 +17,6 @@ Partial Public Class frmSaleReturn
     Private Const xCOL_AmountHome As String = "AmountHome"
     Private Const xCOL_AmountForeign As String = "AmountForeign"
     Private Const xCOL_VATRate As String = "VATRate"
-    Private Const xCOL_ConvertFrate As String = xCOL_VATRate
     Private Const xCOL_VATAmount As String = "VATAmount"
     Private Const xCOL_SCVAT As String = "SCVAT"
     Private Const xCOL_VATID As String = "VATID"
@@ -98,8 +97,8 @@ Partial Public Class frmSaleReturn
     ''' <summary>Tinh gia VND cho tung mua: the line's cost amount, its fixed cost (or else its average cost) times its quantity.</summary>
     Private Sub mChangeProductFromProduct(ByVal rowChange As DataGridViewRow)
         Dim rowDetail As DataRow = dtb.Rows(rowChange.Index)
-        Dim dblCost As Double = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_FirsQuantity))
-        If dblCost = 0 Then dblCost = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_Quantity))
+        Dim dblCost As Double = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_CostPrice))
+        If dblCost = 0 Then dblCost = mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_AvgCost))
         rowDetail.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dblCost * mInit.mGetNumberDouble(rowDetail.Item(gc.FLD_TotalQuantity)), mInit.mIntDigit_Amount)
     End Sub
 
@@ -191,15 +190,15 @@ Partial Public Class frmSaleReturn
 
                     'Tinh so tien=============================
                     rowDetailChange = dtb.Rows(rowChange.Index)
-                    ' Recalculates only when FLD_FirsQuantity is zero; otherwise the stored
+                    ' Recalculates only when FLD_CostPrice is zero; otherwise the stored
                     ' figures are left alone. The amount is the average price for the row's store
                     ' at txtInDate times FLD_TotalQuantity, e.g. 12,000 × 5 = 60,000.
-                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_FirsQuantity)) = 0 Then
+                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_CostPrice)) = 0 Then
                         Dim dbTongTien As Double = 0 'tinh theo gia ban
                         Dim dbTongTienNhap As Double = 0 'tinh theo gia nhap - tong tien cua totalquantity
                         dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, gs, txtInDate.Text)
                         dbTongTienNhap = dbTongTien * mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_TotalQuantity))
-                        rowDetailChange.Item(gc.FLD_Quantity) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
+                        rowDetailChange.Item(gc.FLD_AvgCost) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
                         rowDetailChange.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbTongTienNhap, mInit.mIntDigit_Amount)
                     End If
                     ' Runs last so it sees every cell set above.
@@ -222,13 +221,13 @@ Partial Public Class frmSaleReturn
                     rowDetailChange = dtb.Rows(rowChange.Index)
                     ' Same recalculation as for a product change, because the average price
                     ' depends on the store.
-                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_FirsQuantity)) = 0 Then
+                    If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_CostPrice)) = 0 Then
                         Dim dbTongTien As Double = 0 'tinh theo gia ban
                         Dim dbTongTienNhap As Double = 0 'tinh theo gia nhap - tong tien cua totalquantity
                         Dim sgProductID As String = rowChange.Cells(xCOL_ProductID).Value & String.Empty
                         dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, sgProductID, txtInDate.Text)
                         dbTongTienNhap = dbTongTien * mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_TotalQuantity))
-                        rowDetailChange.Item(gc.FLD_Quantity) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
+                        rowDetailChange.Item(gc.FLD_AvgCost) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
                         rowDetailChange.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbTongTienNhap, mInit.mIntDigit_Amount)
                     End If
                 ' The two detail columns must sit immediately right of the account column. They
@@ -317,7 +316,7 @@ Partial Public Class frmSaleReturn
                     rowChange.Cells(xCOL_AmountForeign).Value = mInit.mFormatNumber(dbPrice * dbQuantity, mInit.mIntDigitDecimal)
                     rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbPrice * dbQuantity * m_VAT, mInit.mIntDigit_Amount)
 
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     ' Tax is rate × amount / 100, e.g. 10 on 50,000 gives 5,000.
                     Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
                     Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
@@ -328,7 +327,7 @@ Partial Public Class frmSaleReturn
 
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
-                Case gc.COL_TotalQuantity
+                Case gc.COL_AmountForeign
                     If m_VAT = 1 Then
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
@@ -337,7 +336,7 @@ Partial Public Class frmSaleReturn
                     Dim dbTotalAmount As Double = dbTotalQuantity * m_VAT
                     rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbTotalAmount, mInit.mIntDigit_Amount)
 
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
                     Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
 
@@ -345,18 +344,18 @@ Partial Public Class frmSaleReturn
                     rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
                     ' Derived only when the unit cost is empty and the amount is nonzero. The
                     ' nonzero check also keeps the divisor below from being zero.
-                    If mInit.mGetNumberDouble(rowChange.Cells(grdUnitCost.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value) <> 0 Then
-                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value)
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdPriceNoTax.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value) <> 0 Then
+                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
                         Dim dbPriceNoTaxIncludeAccume As Double = dbTotalQuantity / dbAmountForeign
                         Dim dbDongia As Double = dbPriceNoTaxIncludeAccume * m_VAT
-                        rowChange.Cells(grdUnitCost.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigitDecimal)
+                        rowChange.Cells(grdPriceNoTax.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigitDecimal)
                         rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbDongia, mInit.mIntDigit_Price)
                     End If
 
                     sumTotal()
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
-                Case gc.COL_Amount
+                Case gc.COL_SCVAT
                     If m_VAT = 1 Then
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
@@ -365,8 +364,8 @@ Partial Public Class frmSaleReturn
                     Dim dbAmountHome As Double = dbAmountForeign * m_VAT
                     rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
                     sumTotal()
-                Case gc.COL_ConvertFrate
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                Case gc.COL_VATRate
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
                     Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
@@ -393,15 +392,15 @@ Partial Public Class frmSaleReturn
                     sumTotal()
                     mChangeProductFromProduct(rowChange)
 
-                Case gc.COL_VATAmount
+                Case gc.COL_AmountHome
                     Dim amountAcum As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     Dim dbVATAmount As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
                     Dim dbTaxAmount As Double = amountAcum * (dbVATAmount / 100)
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbTaxAmount, mInit.mIntDigit_Amount)
                     ' As above, the price is derived only when it is zero and the divisor is
                     ' nonzero.
-                    If mInit.mGetNumberDouble(rowChange.Cells(grdPrice.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value) <> 0 Then
-                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdAmount.Name).Value)
+                    If mInit.mGetNumberDouble(rowChange.Cells(grdPrice.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value) <> 0 Then
+                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
                         Dim dbPriceNoTaxIncludeAccume As Double = dbVATAmount / dbAmountForeign
                         rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigit_Price)
                     End If
@@ -433,13 +432,13 @@ Partial Public Class frmSaleReturn
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigit_Amount)
 
                     'condition to sum total V------------------
-                    If mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_FirsQuantity)) <> 0 Then
-                        ' When FLD_FirsQuantity is set, the total amount is FLD_FirsQuantity ×
+                    If mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_CostPrice)) <> 0 Then
+                        ' When FLD_CostPrice is set, the total amount is FLD_CostPrice ×
                         ' FLD_TotalQuantity, e.g. 3 × 4,000 = 12,000.
                         Dim dbQuantity As Double = 0
                         Dim dbAmountForeign As Double = 0
 
-                        dbQuantity = mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_FirsQuantity))
+                        dbQuantity = mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_CostPrice))
                         dbAmountForeign = dbQuantity * mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_TotalQuantity))
 
                         rowDtAll.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbAmountForeign, mInit.mIntDigit_Amount)
@@ -450,18 +449,18 @@ Partial Public Class frmSaleReturn
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_Unit
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_ConvertFrate).Value)
+                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     Dim sgUnit As String = rowChange.Cells(colName).Value & String.Empty
                     ' Copies the unit to every row, including this one, that has the same positive
                     ' conversion rate. Rows with a zero rate are never touched.
                     For Each iRow As DataGridViewRow In grdDetail.Rows
-                        If mInit.mGetNumberDouble(iRow.Cells(xCOL_ConvertFrate).Value) = dbConvertFrate And dbConvertFrate > 0 Then
+                        If mInit.mGetNumberDouble(iRow.Cells(xCOL_VATRate).Value) = dbConvertFrate And dbConvertFrate > 0 Then
                             iRow.Cells(colName).Value = sgUnit
                         End If
                     Next
                 Case gc.COL_Spec
                     sumTotal()
-                Case gc.COL_TotalAmount
+                Case gc.COL_CostPrice
                     mChangeProductFromProduct(rowChange)
             End Select
         Catch ex As Exception
