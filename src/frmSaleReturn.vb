@@ -112,8 +112,6 @@ Partial Public Class frmSaleReturn
     ''' </summary>
     Private Sub grdChange(ByVal colName As String)
         Try
-            Dim dBVAT As Double = 0
-            Dim dBSCTAX As Double = 0
             Dim rowChange As DataGridViewRow = grdDetail.CurrentRow
             Dim gzCurrency As String = gc.gCurrency_VND
             Dim rowDetailChange As DataRow
@@ -307,19 +305,19 @@ Partial Public Class frmSaleReturn
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
-                    Dim dbQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
                     ' The column to the left receives the entry times m_VAT, e.g. 10 × 2 = 20.
-                    Dim dbAmount As Double = dbQuantity * m_VAT
-                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmount, mInit.mIntDigit_Amount)
+                    Dim dbPriceHome As Double = dbPrice * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbPriceHome, mInit.mIntDigit_Amount)
 
-                    Dim dbPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
+                    Dim dbQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
                     rowChange.Cells(xCOL_AmountForeign).Value = mInit.mFormatNumber(dbPrice * dbQuantity, mInit.mIntDigitDecimal)
                     rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbPrice * dbQuantity * m_VAT, mInit.mIntDigit_Amount)
 
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     ' Tax is rate × amount / 100, e.g. 10 on 50,000 gives 5,000.
-                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
-                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+                    Dim dbVatAmount As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
                     ' Totals are refreshed before the per-row pricing call.
@@ -332,23 +330,23 @@ Partial Public Class frmSaleReturn
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
-                    Dim dbTotalQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim dbTotalAmount As Double = dbTotalQuantity * m_VAT
-                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbTotalAmount, mInit.mIntDigit_Amount)
+                    Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbAmountHome As Double = dbAmountForeign * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
 
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
-                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
-                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVatAmount As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
 
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
-                    ' Derived only when the unit cost is empty and the amount is nonzero. The
+                    ' Derived only when the foreign price is empty and the quantity is nonzero. The
                     ' nonzero check also keeps the divisor below from being zero.
                     If mInit.mGetNumberDouble(rowChange.Cells(grdPriceNoTax.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value) <> 0 Then
-                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
-                        Dim dbPriceNoTaxIncludeAccume As Double = dbTotalQuantity / dbAmountForeign
-                        Dim dbDongia As Double = dbPriceNoTaxIncludeAccume * m_VAT
-                        rowChange.Cells(grdPriceNoTax.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigitDecimal)
+                        Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
+                        Dim dbPriceNoTax As Double = dbAmountForeign / dbTotalQtt
+                        Dim dbDongia As Double = dbPriceNoTax * m_VAT
+                        rowChange.Cells(grdPriceNoTax.Name).Value = mInit.mFormatNumber(dbPriceNoTax, mInit.mIntDigitDecimal)
                         rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbDongia, mInit.mIntDigit_Price)
                     End If
 
@@ -360,14 +358,14 @@ Partial Public Class frmSaleReturn
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
-                    Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim dbAmountHome As Double = dbAmountForeign * m_VAT
-                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
+                    Dim dbSCVat As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbVatAmount As Double = dbSCVat * m_VAT
+                    rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     sumTotal()
                 Case gc.COL_VATRate
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
-                    Dim dbVatAmount As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
-                    Dim dbSCVat As Double = dbConvertFrate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVatAmount As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountHome).Value) / 100
+                    Dim dbSCVat As Double = dbVATRate * mInit.mGetNumberDouble(rowChange.Cells(xCOL_AmountForeign).Value) / 100
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     rowChange.Cells(xCOL_SCVAT).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigitDecimal)
                     If mInit.mGetNumberDouble(rowChange.Cells(grdVAT.Name).Value) <> 0 Then
@@ -381,67 +379,67 @@ Partial Public Class frmSaleReturn
                 Case gc.COL_Price
                     Dim dbUnitPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
                     Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
-                    Dim dbTotalVat As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     ' Both the line amount and the tax are rounded to whole units. Math.Round
                     ' rounds halves to even. Example: 12,345.6 × 2 = 24,691.2 becomes 24,691, and
                     ' 10% of it, 2,469.1, becomes 2,469.
-                    Dim dbNodeVat As Double = Math.Round(dbUnitPrice * dbTotalQtt)
-                    Dim dbSCVat As Double = Math.Round(dbTotalVat * (dbNodeVat / 100))
-                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbNodeVat, mInit.mIntDigit_Amount)
-                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigit_Amount)
+                    Dim dbAmountHome As Double = Math.Round(dbUnitPrice * dbTotalQtt)
+                    Dim dbVatAmount As Double = Math.Round(dbVATRate * (dbAmountHome / 100))
+                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     sumTotal()
                     mChangeProductFromProduct(rowChange)
 
                 Case gc.COL_AmountHome
-                    Dim amountAcum As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
-                    Dim dbVATAmount As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim dbTaxAmount As Double = amountAcum * (dbVATAmount / 100)
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbAmountHome As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbTaxAmount As Double = dbVATRate * (dbAmountHome / 100)
                     rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbTaxAmount, mInit.mIntDigit_Amount)
                     ' As above, the price is derived only when it is zero and the divisor is
                     ' nonzero.
                     If mInit.mGetNumberDouble(rowChange.Cells(grdPrice.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value) <> 0 Then
-                        Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
-                        Dim dbPriceNoTaxIncludeAccume As Double = dbVATAmount / dbAmountForeign
-                        rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbPriceNoTaxIncludeAccume, mInit.mIntDigit_Price)
+                        Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
+                        Dim dbPrice As Double = dbAmountHome / dbTotalQtt
+                        rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbPrice, mInit.mIntDigit_Price)
                     End If
 
                     sumTotal()
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_Quantity
-                    Dim PriceNoTax As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim amountNoTax As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Price).Value)
+                    Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
+                    Dim dbUnitPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Price).Value)
 
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
 
                     Dim rowDtAll As DataRow = dtb.Rows(rowChange.Index)
                     ' With no product there is nothing to check or price.
                     If (rowChange.Cells(xCOL_ProductID).Value & String.Empty) = String.Empty Then Exit Sub
                     ' On failure the cell is cleared and gc.msgInvalid is written into the data
                     ' row's total amount in place of a figure.
-                    If mIsExistProductTax(rowChange.Cells(xCOL_ProductID).Value.ToString, cboTAX.SelectedValue.ToString, PriceNoTax) = False Then     'Kiem tra mat hang co thuoc nhom the nay ko?
+                    If mIsExistProductTax(rowChange.Cells(xCOL_ProductID).Value.ToString, cboTAX.SelectedValue.ToString, dbTotalQtt) = False Then     'Kiem tra mat hang co thuoc nhom the nay ko?
                         rowChange.Cells(colName).Value = String.Empty
                         rowDtAll.Item(gc.FLD_TotalAmount) = gc.msgInvalid
                         Exit Sub
                     End If
 
-                    Dim dbAmountHome As Double = Math.Round(amountNoTax * PriceNoTax)
-                    Dim dbSCVat As Double = Math.Round(dbConvertFrate * (dbAmountHome / 100))
+                    Dim dbAmountHome As Double = Math.Round(dbUnitPrice * dbTotalQtt)
+                    Dim dbVatAmount As Double = Math.Round(dbVATRate * (dbAmountHome / 100))
 
                     rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
-                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbSCVat, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_VATAmount).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
 
                     'condition to sum total V------------------
                     If mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_CostPrice)) <> 0 Then
                         ' When FLD_CostPrice is set, the total amount is FLD_CostPrice ×
                         ' FLD_TotalQuantity, e.g. 3 × 4,000 = 12,000.
-                        Dim dbQuantity As Double = 0
-                        Dim dbAmountForeign As Double = 0
+                        Dim dbCostPrice As Double = 0
+                        Dim dbCostAmount As Double = 0
 
-                        dbQuantity = mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_CostPrice))
-                        dbAmountForeign = dbQuantity * mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_TotalQuantity))
+                        dbCostPrice = mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_CostPrice))
+                        dbCostAmount = dbCostPrice * mInit.mGetNumberDouble(rowDtAll.Item(gc.FLD_TotalQuantity))
 
-                        rowDtAll.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbAmountForeign, mInit.mIntDigit_Amount)
+                        rowDtAll.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbCostAmount, mInit.mIntDigit_Amount)
 
                     End If
 
@@ -449,12 +447,12 @@ Partial Public Class frmSaleReturn
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_Unit
-                    Dim dbConvertFrate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
+                    Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     Dim sgUnit As String = rowChange.Cells(colName).Value & String.Empty
                     ' Copies the unit to every row, including this one, that has the same positive
-                    ' conversion rate. Rows with a zero rate are never touched.
+                    ' VAT rate. Rows with a zero rate are never touched.
                     For Each iRow As DataGridViewRow In grdDetail.Rows
-                        If mInit.mGetNumberDouble(iRow.Cells(xCOL_VATRate).Value) = dbConvertFrate And dbConvertFrate > 0 Then
+                        If mInit.mGetNumberDouble(iRow.Cells(xCOL_VATRate).Value) = dbVATRate And dbVATRate > 0 Then
                             iRow.Cells(colName).Value = sgUnit
                         End If
                     Next
