@@ -103,7 +103,6 @@ Partial Public Class frmExportReturn
     ''' </summary>
     Private Sub mSetNewCell(ByVal strColName As String)
         Try
-            Dim dblPriceProduct As Double = 0
             Dim dblPriceProductCur As Double = 0
             Dim vdRow As DataGridViewRow = dgList.CurrentRow
             ' Every choice dialog below gets vstrCode except the expense-account one, which uses
@@ -111,7 +110,7 @@ Partial Public Class frmExportReturn
             Dim vstrCode = intGroupID
             Select Case strColName.ToLower
                 Case colProductID
-                    Dim vstrProductID As String = CStr(vdRow.Cells(strColName).Value & String.Empty)
+                    Dim vstrProductID As String = vdRow.Cells(strColName).Value & String.Empty
                     If vstrProductID.Trim = String.Empty Then Exit Sub
                     ' An unknown ID opens the product choice with the typed text as prefix. An
                     ' empty result clears the product cells and the store.
@@ -132,13 +131,13 @@ Partial Public Class frmExportReturn
 
                     ' A product with no price in the selected price currency is rejected. Only the
                     ' ID cell is cleared, and the other product cells keep their earlier values.
-                    If Not isExist(vstrProductID, CStr(cboPriceCur.SelectedValue & String.Empty)) Then
+                    If Not isExist(vstrProductID, cboPriceCur.SelectedValue & String.Empty) Then
                         mShowMessage(constMessIfPriceNull, constPriceList, String.Empty, rtMessageWarning)
                         vdRow.Cells(strColName).Value = String.Empty
                         Exit Sub
                     End If
 
-                    dblPriceProductCur = mGetPriceProduct(vstrProductID, CStr(cboPriceCur.SelectedValue & String.Empty))
+                    dblPriceProductCur = mGetPriceProduct(vstrProductID, cboPriceCur.SelectedValue & String.Empty)
 
                     vdRow.Cells(colDonGia).Value = mFormatNumber(dblPriceProductCur, mIntDigit_Price)
                     Dim objItem As ProductEntity = ProductBus.GetItemByKey(vstrProductID)
@@ -182,7 +181,7 @@ Partial Public Class frmExportReturn
                     mSetStockAccount(vdRow)
 
                 Case colStoreID
-                    Dim strStoreID As String = CStr(vdRow.Cells(strColName).Value & String.Empty)
+                    Dim strStoreID As String = vdRow.Cells(strColName).Value & String.Empty
                     If strStoreID.Trim = String.Empty Then Exit Sub
 
                     If Not StoreBus.isExist(strStoreID.ToUpper) Then
@@ -200,7 +199,7 @@ Partial Public Class frmExportReturn
                 Case colDebitAccID, colCreditAccID
                     vdRow.Cells(dgList.CurrentCell.ColumnIndex + 1).Value = String.Empty
                     vdRow.Cells(dgList.CurrentCell.ColumnIndex + 2).Value = String.Empty
-                    Dim strID As String = CStr(dgList.CurrentCell.Value & String.Empty)
+                    Dim strID As String = dgList.CurrentCell.Value & String.Empty
                     If strID.Trim = String.Empty Then Exit Sub
                     Dim objItem As AccountEntity = AccountBus.GetItemByID(strID)
                     If AccountBus.isHasChild(strID) Or objItem Is Nothing Then
@@ -212,7 +211,7 @@ Partial Public Class frmExportReturn
                 Case colExpenseTKN
                     vdRow.Cells(dgList.CurrentCell.ColumnIndex + 1).Value = String.Empty
                     vdRow.Cells(dgList.CurrentCell.ColumnIndex + 2).Value = String.Empty
-                    Dim strID As String = CStr(dgList.CurrentCell.Value & String.Empty)
+                    Dim strID As String = dgList.CurrentCell.Value & String.Empty
                     If strID.Trim = String.Empty Then Exit Sub
                     Dim objItem As AccountEntity = AccountBus.GetItemByID(strID)
                     If AccountBus.isHasChild(strID) Or objItem Is Nothing Then
@@ -226,7 +225,7 @@ Partial Public Class frmExportReturn
                 Case colDebitDetail1, colCreditDetail1, colStockDetail1
                     vdRow.Cells(dgList.CurrentCell.ColumnIndex + 1).Value = String.Empty
                     Dim strAccountID As String = dgList.AccID
-                    Dim strDetailID As String = CStr(dgList.CurrentCell.Value & String.Empty)
+                    Dim strDetailID As String = dgList.CurrentCell.Value & String.Empty
                     If strAccountID = String.Empty Then vdRow.Cells(strColName).Value = String.Empty : Exit Sub
                     If strDetailID.Trim = String.Empty Then Exit Sub
 
@@ -243,7 +242,7 @@ Partial Public Class frmExportReturn
                 Case colDebitDetail2, colCreditDetail2, colStockDetail2
                     Dim strAccountID As String = dgList.AccID
                     Dim strDetailID1 As String = dgList.Detail1
-                    Dim strDetailID2 As String = CStr(dgList.CurrentCell.Value & String.Empty)
+                    Dim strDetailID2 As String = dgList.CurrentCell.Value & String.Empty
                     If strAccountID = String.Empty Or strDetailID1 = String.Empty Then vdRow.Cells(strColName).Value = String.Empty : Exit Sub
                     If strDetailID2.Trim = String.Empty Then Exit Sub
 
@@ -263,25 +262,25 @@ Partial Public Class frmExportReturn
                         vdRow.Cells(strColName).Value = "0"
                         Exit Sub
                     Else
-                        Dim dblSoluong As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
-                        Dim dblGiaNT As Double
+                        Dim dblGiaNT As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
+                        Dim dblDonGia As Double
 
                         'assign new values
-                        dblGiaNT = dblSoluong * dblExRateItem
+                        dblDonGia = dblGiaNT * dblExRateItem
                         ' The cell to the left gets this value times dblExRateItem, e.g. 10 ×
                         ' 23000 = 230000.
-                        vdRow.Cells(dgList.CurrentCell.ColumnIndex - 1).Value = mFormatNumber(dblGiaNT, mIntDigit_Amount)
+                        vdRow.Cells(dgList.CurrentCell.ColumnIndex - 1).Value = mFormatNumber(dblDonGia, mIntDigit_Amount)
 
-                        Dim dblDonGia As Double, dblThanhTien As Double, dblThanhTienNguyenTe As Double
+                        Dim dblSoluong As Double, dblThanhTien As Double, dblThanhTienNguyenTe As Double
                         'get current row's values
-                        dblDonGia = mGetNumberDouble(vdRow.Cells(colSoluong).Value)
+                        dblSoluong = mGetNumberDouble(vdRow.Cells(colSoluong).Value)
 
                         'assign new values
-                        dblThanhTienNguyenTe = dblDonGia * dblSoluong
+                        dblThanhTienNguyenTe = dblGiaNT * dblSoluong
                         ' dblThanhTien is dblThanhTienNguyenTe × dblExRateItem. Example:
                         ' colSoluong 5, this cell 2, rate 23000 gives colDonGiaCur 10 and colTotal
                         ' 230000.
-                        dblThanhTien = dblDonGia * dblSoluong * dblExRateItem
+                        dblThanhTien = dblGiaNT * dblSoluong * dblExRateItem
 
                         vdRow.Cells(colDonGiaCur).Value = mFormatNumber(dblThanhTienNguyenTe, mIntDigitDecimal)
                         vdRow.Cells(colTotal).Value = mFormatNumber(dblThanhTien, mIntDigit_Amount)
@@ -347,10 +346,10 @@ Partial Public Class frmExportReturn
                         vdRow.Cells(strColName).Value = 0
                         Exit Sub
                     Else
-                        Dim dblDonGiaNT As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
+                        Dim dblThanhTienNguyenTe As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
                         Dim dblThanhTien As Double
 
-                        dblThanhTien = dblDonGiaNT * dblExRateItem
+                        dblThanhTien = dblThanhTienNguyenTe * dblExRateItem
                         vdRow.Cells(dgList.CurrentCell.ColumnIndex - 1).Value = mFormatNumber(dblThanhTien, mIntDigit_Amount)
                     End If
                     mSumTotalAll()
@@ -376,24 +375,24 @@ Partial Public Class frmExportReturn
                 Case colGroupRowNum
                     Dim dblDonGia As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
                     Dim dblSoluong As Double = mGetNumberDouble(vdRow.Cells(colSoluong).Value)
-                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
+                    Dim dblThueSuat As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     ' Math.Round rounds halves to even, so 37.5 becomes 38 but 36.5 becomes 36.
                     ' Tax is taken from the rounded amount and is not itself rounded: 38 at
                     ' colTaxPercent 10 gives 3.8.
                     Dim dblThanhTien As Double = Math.Round(dblDonGia * dblSoluong)
-                    Dim dblThue As Double = dblCostRate * (dblThanhTien / 100)
+                    Dim dblThue As Double = dblThueSuat * (dblThanhTien / 100)
 
                     vdRow.Cells(colTotal).Value = mFormatNumber(dblThanhTien, mIntDigit_Amount)
                     vdRow.Cells(colCreditProductValue).Value = mFormatNumber(dblThue, mIntDigit_Amount)
                     mSumTotalAll()
                     mSetStockAccount(vdRow)
                 Case colCreditProductValuePercent
-                    Dim dblCostRate As Double, dblThanhTien As Double, dblThue As Double
-                    dblCostRate = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
+                    Dim dblThueSuat As Double, dblThanhTien As Double, dblThue As Double
+                    dblThueSuat = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     dblThanhTien = mGetNumberDouble(vdRow.Cells(strColName).Value)
 
                     ' The edited cell is treated as the amount. 500 at colTaxPercent 8 gives 40.
-                    dblThue = dblCostRate * (dblThanhTien / 100)
+                    dblThue = dblThueSuat * (dblThanhTien / 100)
 
                     vdRow.Cells(colCreditProductValue).Value = mFormatNumber(dblThue, mIntDigit_Amount)
 
@@ -409,12 +408,12 @@ Partial Public Class frmExportReturn
                 Case colSoluong
                     Dim dblSoluong As Double = mGetNumberDouble(vdRow.Cells(strColName).Value)
                     Dim dblDonGia As Double = mGetNumberDouble(vdRow.Cells(colDonGia).Value)
-                    Dim dblCostRate As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
+                    Dim dblThueSuat As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
                     ' An empty product exits before the quantity check, leaving the totals
                     ' unchanged.
                     If vdRow.Cells(colProductID).Value & String.Empty = String.Empty Then Exit Sub
                     ' A quantity rejected by mCheckQuantity is cleared, and nothing is recomputed.
-                    If Not mCheckQuantity(vdRow.Cells(colProductID).Value.ToString, CStr(cboPriceCur.SelectedValue & String.Empty), dblSoluong) Then
+                    If Not mCheckQuantity(vdRow.Cells(colProductID).Value.ToString, cboPriceCur.SelectedValue & String.Empty, dblSoluong) Then
                         vdRow.Cells(strColName).Value = String.Empty
                         Exit Sub
                     End If
@@ -422,7 +421,7 @@ Partial Public Class frmExportReturn
                     Dim dblThanhTien As Double = Math.Round(dblDonGia * dblSoluong)
                     ' Both the amount and the tax are rounded to whole units, halves to even.
                     ' Example: 1234.5 becomes 1234.
-                    Dim dblThue As Double = Math.Round(dblCostRate * (dblThanhTien / 100))
+                    Dim dblThue As Double = Math.Round(dblThueSuat * (dblThanhTien / 100))
 
                     vdRow.Cells(colTotal).Value = mFormatNumber(dblThanhTien, mIntDigit_Amount)
                     vdRow.Cells(colCreditProductValue).Value = mFormatNumber(dblThue, mIntDigit_Amount)
@@ -430,7 +429,7 @@ Partial Public Class frmExportReturn
                     mSetStockAccount(vdRow)
                 Case colTaxType
                     Dim dblThueSuat As Double = mGetNumberDouble(vdRow.Cells(colTaxPercent).Value)
-                    Dim strTaxType As String = CStr(vdRow.Cells(strColName).Value & String.Empty)
+                    Dim strTaxType As String = vdRow.Cells(strColName).Value & String.Empty
                     ' The tax type is copied to every row with the same positive tax percent, the
                     ' current row included. Rows at 0 percent are never changed.
                     For Each dgRow As DataGridViewRow In dgList.Rows
