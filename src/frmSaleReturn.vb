@@ -28,7 +28,7 @@ Partial Public Class frmSaleReturn
     Private m_VATAccID As String = gc.ACC_VAT_DefaultID
 
     ''' <summary>The rate of the foreign entries; 1 means there are none.</summary>
-    Private ReadOnly Property m_VAT As Double
+    Private ReadOnly Property m_ExRate As Double
         Get
             Return mInit.mGetNumberDouble(txtRate.Text)
         End Get
@@ -119,19 +119,19 @@ Partial Public Class frmSaleReturn
                 Case gc.COL_ProductID
                     ' Appending String.Empty turns an empty cell value into text, so Trim and
                     ' ToUpper do not fail.
-                    Dim gs As String = rowChange.Cells(colName).Value & String.Empty
-                    If gs.Trim = String.Empty Then Exit Sub
+                    Dim sgProductID As String = rowChange.Cells(colName).Value & String.Empty
+                    If sgProductID.Trim = String.Empty Then Exit Sub
                     ' The code is looked up upper-cased. An unknown code opens the chooser instead
                     ' of being rejected.
-                    If ProductBus.isExist(gs.ToUpper) = False Then
+                    If ProductBus.isExist(sgProductID.ToUpper) = False Then
                         Dim rpt As New frmProductChoice(gzCurrency)
                         mInit.mShowFromDialog(rpt)
-                        gs = rpt.retProductID
+                        sgProductID = rpt.retProductID
                         ' An empty result means the chooser was closed without a pick. Clearing
                         ' the descriptive cells keeps the row from showing a previous product's
                         ' details.
-                        If gs = String.Empty Then
-                            rowChange.Cells(colName).Value = gs
+                        If sgProductID = String.Empty Then
+                            rowChange.Cells(colName).Value = sgProductID
                             rowChange.Cells(xCOL_ProductName).Value = String.Empty
                             rowChange.Cells(xCOL_Unit).Value = String.Empty
                             rowChange.Cells(xCOL_Spec).Value = String.Empty
@@ -141,14 +141,14 @@ Partial Public Class frmSaleReturn
                     End If
                     ' The product must belong to the tax group selected in cboTAX. If it does not,
                     ' the code is cleared and none of the later defaults are filled.
-                    If mIsExistProductTax(gs, cboTAX.SelectedValue & String.Empty) = False Then 'Kiem tra mat hang co thuoc nhom the nay ko?
+                    If mIsExistProductTax(sgProductID, cboTAX.SelectedValue & String.Empty) = False Then 'Kiem tra mat hang co thuoc nhom the nay ko?
                         mInit.mShowMessage(mMsg.MSG_PRODUCTTAX_NO, mMsg.TITLE_ERROR, mMsg.TITLE_HELP_PRODUCTTAX_NO, mc.TYPEMSG_CRITICAL)
                         rowChange.Cells(colName).Value = String.Empty
                         Exit Sub
                     End If
-                    Dim sngAvgPrice As Double = mGetAvgPrice(gs, cboTAX.SelectedValue & String.Empty)
+                    Dim sngAvgPrice As Double = mGetAvgPrice(sgProductID, cboTAX.SelectedValue & String.Empty)
                     rowChange.Cells(xCOL_Price).Value = mInit.mFormatNumber(sngAvgPrice, mInit.mIntDigit_Price)
-                    Dim pro As ProductEntity = ProductBus.GetItemByKey(gs)
+                    Dim pro As ProductEntity = ProductBus.GetItemByKey(sgProductID)
                     ' The stored ID replaces whatever the user typed, so case and spelling match
                     ' the product table.
                     rowChange.Cells(colName).Value = pro.ID
@@ -194,7 +194,7 @@ Partial Public Class frmSaleReturn
                     If mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_CostPrice)) = 0 Then
                         Dim dbTongTien As Double = 0 'tinh theo gia ban
                         Dim dbTongTienNhap As Double = 0 'tinh theo gia nhap - tong tien cua totalquantity
-                        dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, gs, txtInDate.Text)
+                        dbTongTien = mInit.mGetAvgPrice(rowDetailChange.Item(gc.FLD_StoreID) & String.Empty, sgProductID, txtInDate.Text)
                         dbTongTienNhap = dbTongTien * mInit.mGetNumberDouble(rowDetailChange.Item(gc.FLD_TotalQuantity))
                         rowDetailChange.Item(gc.FLD_AvgCost) = mInit.mFormatNumber(dbTongTien, mInit.mIntDigit_Quantity)
                         rowDetailChange.Item(gc.FLD_TotalAmount) = mInit.mFormatNumber(dbTongTienNhap, mInit.mIntDigit_Amount)
@@ -202,17 +202,17 @@ Partial Public Class frmSaleReturn
                     ' Runs last so it sees every cell set above.
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_StoreID
-                    Dim sg As String = rowChange.Cells(colName).Value & String.Empty
-                    If sg.Trim = String.Empty Then Exit Sub
+                    Dim sgStoreID As String = rowChange.Cells(colName).Value & String.Empty
+                    If sgStoreID.Trim = String.Empty Then Exit Sub
                     ' The chooser result is written back even when empty, so closing the chooser
                     ' clears the store.
-                    If StoreBus.isExist(sg.ToUpper) = False Then
+                    If StoreBus.isExist(sgStoreID.ToUpper) = False Then
                         Dim rpt As New frmStoreChoice(gzCurrency)
                         mInit.mShowFromDialog(rpt)
-                        sg = rpt.retStoreID
-                        rowChange.Cells(colName).Value = sg
+                        sgStoreID = rpt.retStoreID
+                        rowChange.Cells(colName).Value = sgStoreID
                     Else
-                        rowChange.Cells(colName).Value = sg.ToUpper
+                        rowChange.Cells(colName).Value = sgStoreID.ToUpper
                     End If
 
                     'Tinh so tien=============================
@@ -299,20 +299,20 @@ Partial Public Class frmSaleReturn
                         rowChange.Cells(colName).Value = rpt.retDt2ID
                     End If
                 Case gc.COL_PriceNoTax
-                    ' When m_VAT is 1 the entry is reset to 0 and nothing downstream is
+                    ' When m_ExRate is 1 the entry is reset to 0 and nothing downstream is
                     ' recalculated.
-                    If m_VAT = 1 Then
+                    If m_ExRate = 1 Then
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
                     Dim dbPrice As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    ' The column to the left receives the entry times m_VAT, e.g. 10 × 2 = 20.
-                    Dim dbPriceHome As Double = dbPrice * m_VAT
+                    ' The column to the left receives the entry times m_ExRate, e.g. 10 × 2 = 20.
+                    Dim dbPriceHome As Double = dbPrice * m_ExRate
                     rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbPriceHome, mInit.mIntDigit_Amount)
 
                     Dim dbQuantity As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_Quantity).Value)
                     rowChange.Cells(xCOL_AmountForeign).Value = mInit.mFormatNumber(dbPrice * dbQuantity, mInit.mIntDigitDecimal)
-                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbPrice * dbQuantity * m_VAT, mInit.mIntDigit_Amount)
+                    rowChange.Cells(xCOL_AmountHome).Value = mInit.mFormatNumber(dbPrice * dbQuantity * m_ExRate, mInit.mIntDigit_Amount)
 
                     Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
                     ' Tax is rate × amount / 100, e.g. 10 on 50,000 gives 5,000.
@@ -326,12 +326,12 @@ Partial Public Class frmSaleReturn
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_AmountForeign
-                    If m_VAT = 1 Then
+                    If m_ExRate = 1 Then
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
                     Dim dbAmountForeign As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim dbAmountHome As Double = dbAmountForeign * m_VAT
+                    Dim dbAmountHome As Double = dbAmountForeign * m_ExRate
                     rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbAmountHome, mInit.mIntDigit_Amount)
 
                     Dim dbVATRate As Double = mInit.mGetNumberDouble(rowChange.Cells(xCOL_VATRate).Value)
@@ -345,7 +345,7 @@ Partial Public Class frmSaleReturn
                     If mInit.mGetNumberDouble(rowChange.Cells(grdPriceNoTax.Name).Value) = 0 And mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value) <> 0 Then
                         Dim dbTotalQtt As Double = mInit.mGetNumberDouble(rowChange.Cells(grdQuantity.Name).Value)
                         Dim dbPriceNoTax As Double = dbAmountForeign / dbTotalQtt
-                        Dim dbDongia As Double = dbPriceNoTax * m_VAT
+                        Dim dbDongia As Double = dbPriceNoTax * m_ExRate
                         rowChange.Cells(grdPriceNoTax.Name).Value = mInit.mFormatNumber(dbPriceNoTax, mInit.mIntDigitDecimal)
                         rowChange.Cells(grdPrice.Name).Value = mInit.mFormatNumber(dbDongia, mInit.mIntDigit_Price)
                     End If
@@ -354,12 +354,12 @@ Partial Public Class frmSaleReturn
                     'Tinh gia VND cho tung mua
                     mChangeProductFromProduct(rowChange)
                 Case gc.COL_SCVAT
-                    If m_VAT = 1 Then
+                    If m_ExRate = 1 Then
                         rowChange.Cells(colName).Value = 0
                         Exit Sub
                     End If
                     Dim dbSCVat As Double = mInit.mGetNumberDouble(rowChange.Cells(colName).Value)
-                    Dim dbVatAmount As Double = dbSCVat * m_VAT
+                    Dim dbVatAmount As Double = dbSCVat * m_ExRate
                     rowChange.Cells(grdDetail.CurrentCell.ColumnIndex - 1).Value = mInit.mFormatNumber(dbVatAmount, mInit.mIntDigit_Amount)
                     sumTotal()
                 Case gc.COL_VATRate
